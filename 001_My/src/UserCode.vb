@@ -77,4 +77,8 @@ Public Module UserCode
         Forms("运货单位").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub
 
+    Sub AUserManage(ByVal e As Foxtable.RibbonButtonEventArgs)
+        Forms("用户管理").Open(Integer.MaxValue, Integer.MaxValue)
+    End Sub
+
 End Module

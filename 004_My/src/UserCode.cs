@@ -1,7 +1,4 @@
 using Foxtable;
-using Foxtable.Entity;
-using Foxtable.Sheet.Formula;
-using Foxtable.Script;
 using System.Data.SqlClient;
 using System.Data.OleDb;
 using System.Windows;

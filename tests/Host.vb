@@ -71,6 +71,16 @@ Public Module Host
         Return Said(Sub() Forms(form).Controls(button).PerformClick())
     End Function
 
+    ''' <summary>Ticks the check box of each named waybill in a form's grid, which makes its row current, as a click does.</summary>
+    Public Function Check(view As String, ParamArray bills As String()) As Foxtable.Table
+        Dim t = Tables(view)
+        For Each b In bills
+            t.Position = t.Rows.FindIndex(Function(r) r("billno") = b)
+            t.CheckRow(t.Position)
+        Next
+        Return t
+    End Function
+
     ''' <summary>The bill numbers of a view, in its order.</summary>
     Public Function Bills(view As String) As String
         Return String.Join(",", Tables(view).Rows.Select(Function(r) r("billno")))

@@ -120,9 +120,10 @@ Namespace Foxtable
             Base = row
         End Sub
 
+        ''' <summary>A column's value; Nothing where it is null.</summary>
         Default Public Property Item(name As String) As Object
             Get
-                Return Base(name)
+                Return If(Base.IsNull(name), Nothing, Base(name))
             End Get
             Set(value As Object)
                 Base(name) = If(value, DBNull.Value)

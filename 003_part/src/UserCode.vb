@@ -233,7 +233,7 @@ Public Module UserCode
     End Sub
 
     Sub AQBtn33hDkEELemMN(ByVal e As Foxtable.FormEventArgs)
-
+        e.Form.Text = e.Form.Text & "-" & OO_00oOO.Forms("用户管理").Controls("ListBox1").SelectedItem
     End Sub
 
     Sub A17LRiHTQ76x8FTmB(ByVal e As Foxtable.ControlEventArgs)

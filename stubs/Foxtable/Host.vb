@@ -174,7 +174,7 @@ Namespace Foxtable.Forms
             Dim tabs As New TabControl With {.Dock = DockStyle.Fill}
             For Each t In DataTableSet.Keys
                 Dim page As New TabPage(t), grid As New WinForm.Table(Tables(t)) With {.Dock = DockStyle.Fill}
-                Dim add As New Button With {.Text = "增加", .Dock = DockStyle.Bottom}, save As New Button With {.Text = "保存", .Dock = DockStyle.Bottom}
+                Dim add As New Button With {.Name = "增加" & t, .Text = "增加", .Dock = DockStyle.Bottom}, save As New Button With {.Text = "保存", .Dock = DockStyle.Bottom}
                 AddHandler add.Click, Sub()
                                           DataTables(t).Base.Rows.Add(DataTables(t).Base.NewRow())
                                           Tables(t).Position = Tables(t).View.Count - 1

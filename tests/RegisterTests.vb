@@ -85,6 +85,8 @@ Public Class RegisterTests
         Menu("欠款未收回")
         Tables("欠款未收回_Table1").Sort = "billno DESC"
         Tables("欠款未收回_Table1").Position = 1
-        Assert.Equal("D1", Tables("hydj").Current("billno"))
+        Dim current = Tables("hydj").Current("billno")
+        Tables("欠款未收回_Table1").Sort = ""
+        Assert.Equal("D1", current)
     End Sub
 End Class

@@ -90,8 +90,10 @@ Namespace Foxtable
             Dim c As New NpgsqlCommand("", Syscmd.Project.Connection("sqldb"))
             Select Case r.RowState
                 Case DataRowState.Added
-                    c.CommandText = "insert into " & Base.TableName & " (" & String.Join(",", cols.Select(Function(x) """" & x.ColumnName & """")) &
-                        ") values (" & String.Join(",", cols.Select(Function(x) "@p" & x.Ordinal)) & ") returning _identify"
+                    ' Columns left empty take the table's defaults; the row reads back what was stored.
+                    Dim given = cols.Where(Function(x) Not r.IsNull(x)).ToList()
+                    c.CommandText = "insert into " & Base.TableName & If(given.Count = 0, " default values", " (" & String.Join(",", given.Select(Function(x) """" & x.ColumnName & """")) &
+                        ") values (" & String.Join(",", given.Select(Function(x) "@p" & x.Ordinal)) & ")") & " returning *"
                 Case DataRowState.Modified
                     c.CommandText = "update " & Base.TableName & " set " & String.Join(",", cols.Select(Function(x) """" & x.ColumnName & """=@p" & x.Ordinal)) & " where _identify=@id"
                 Case DataRowState.Deleted
@@ -107,8 +109,13 @@ Namespace Foxtable
                 Next
                 c.Parameters.AddWithValue("id", r("_identify"))
             End If
-            Dim id = c.ExecuteScalar()
-            If r.RowState = DataRowState.Added Then r("_identify") = id
+            Using reader = c.ExecuteReader()
+                While reader.Read()
+                    For i = 0 To reader.FieldCount - 1
+                        r(reader.GetName(i)) = reader(i)
+                    Next
+                End While
+            End Using
             r.AcceptChanges()
         End Sub
     End Class

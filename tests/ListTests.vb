@@ -68,6 +68,16 @@ Public Class ListTests
     End Sub
 
     <Fact>
+    Public Sub SqlServerFormsAreNotRewrittenInsideLiterals()
+        Menu("用户管理")
+        Press("用户管理", "增加")
+        Forms("增加用户").Controls("UserName").Value = "[Name]'s {Users}"
+        Forms("增加用户").Controls("UserGroup").Value = "组"
+        Press("增加用户", "确定")
+        Assert.Equal(1L, Sql("select count(*) from users where name = @p0", "[Name]'s {Users}"))
+    End Sub
+
+    <Fact>
     Public Sub ServerSettingIsShownAndSaved()
         Menu("软件注册")
         Assert.Equal(".", Forms("软件注册").Controls("TextBox1").Text)

@@ -1,6 +1,5 @@
 ' Part of the host stand-in: its tables, table views and SQL commands, with PostgreSQL (through Npgsql) in place
 ' of SQL Server. The few SQL Server forms the given SQL uses are rewritten here or served by stubs/sqlserver.sql.
-Imports System.Data
 Imports System.Text.RegularExpressions
 Imports Npgsql
 
@@ -19,7 +18,7 @@ Namespace Foxtable
         End Function
 
         Function Command(text As String, connectionName As String) As NpgsqlCommand
-            Return New NpgsqlCommand(Translate(text), Syscmd.Project.Connection(connectionName))
+            Return New NpgsqlCommand(Translate(text), Syscmd.Project.Connections(connectionName))
         End Function
     End Module
 
@@ -87,7 +86,7 @@ Namespace Foxtable
 
         Friend Sub SaveRow(r As System.Data.DataRow)
             Dim cols = Base.Columns.Cast(Of DataColumn).Where(Function(x) x.ColumnName <> "_identify").ToList()
-            Dim c As New NpgsqlCommand("", Syscmd.Project.Connection("sqldb"))
+            Dim c As New NpgsqlCommand("", Syscmd.Project.Connections("sqldb"))
             Select Case r.RowState
                 Case DataRowState.Added
                     ' Columns left empty take the table's defaults; the row reads back what was stored.
@@ -179,10 +178,7 @@ Namespace Foxtable
             Me.Name = name
         End Sub
 
-        Public Property Visible As Boolean
-            Get
-                Return Not Table.Hidden.Contains(Name)
-            End Get
+        Public WriteOnly Property Visible As Boolean
             Set(value As Boolean)
                 If value Then Table.Hidden.Remove(Name) Else Table.Hidden.Add(Name)
                 Table.Refresh()
@@ -211,7 +207,6 @@ Namespace Foxtable
     ''' <summary>A view of a DataTable: the main view, or a Table control on a form, with its own order,
     ''' current row, checked rows and subtotals.</summary>
     Public Class Table
-        Public ReadOnly Name As String
         Public ReadOnly View As DataView
         Public ReadOnly Binding As BindingSource
         Public ReadOnly SubtotalGroups As New List(Of SubtotalGroup)
@@ -221,8 +216,7 @@ Namespace Foxtable
         Friend ReadOnly Events As Dictionary(Of String, String)
         Public Event Changed()
 
-        Public Sub New(name As String, table As DataTable, events As Dictionary(Of String, String))
-            Me.Name = name
+        Public Sub New(table As DataTable, events As Dictionary(Of String, String))
             Me.Events = events
             View = New DataView(table.Base)
             Binding = New BindingSource(View, "")
@@ -298,15 +292,15 @@ Namespace Foxtable
         ''' <summary>The style the DrawCell event gives that cell, or Nothing.</summary>
         Public Function DrawCell(index As Integer, col As String) As String
             If Not Events.ContainsKey("DrawCell") Then Return Nothing
-            Dim e As New DrawCellEventArgs With {.Table = Me, .Row = New Row(View(index).Row), .Col = Cols(col)}
+            Dim e As New DrawCellEventArgs With {.Row = New Row(View(index).Row), .Col = Cols(col)}
             Syscmd.Project.Raise(Events("DrawCell"), e)
             Return e.Style
         End Function
 
-        ''' <summary>Whether the PrepareEdit event lets that cell be edited.</summary>
-        Public Function PrepareEdit(index As Integer, col As String) As Boolean
+        ''' <summary>Whether the PrepareEdit event lets a cell be edited.</summary>
+        Public Function PrepareEdit() As Boolean
             If Not Events.ContainsKey("PrepareEdit") Then Return True
-            Dim e As New RowColEventArgs With {.Table = Me, .Row = New Row(View(index).Row), .Col = Cols(col)}
+            Dim e As New RowColEventArgs
             Syscmd.Project.Raise(Events("PrepareEdit"), e)
             Return Not e.Cancel
         End Function
@@ -332,10 +326,7 @@ Namespace Foxtable
         End Sub
 
         Private Shared Function GroupValue(v As Object, group As DateGroupEnum) As String
-            If TypeOf v Is Date Then
-                If group = DateGroupEnum.Year Then Return CDate(v).Year.ToString()
-                If group = DateGroupEnum.Day Then Return CDate(v).ToString("yyyy-MM-dd")
-            End If
+            If TypeOf v Is Date AndAlso group = DateGroupEnum.Day Then Return CDate(v).ToString("yyyy-MM-dd")
             Return v.ToString()
         End Function
     End Class

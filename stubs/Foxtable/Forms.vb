@@ -45,10 +45,6 @@ Namespace Foxtable
                 Return
             End If
             Window = New System.Windows.Forms.Form With {.Text = Name, .Size = New Size(900, 560)}
-            If x <> Integer.MaxValue Then
-                Window.StartPosition = FormStartPosition.Manual
-                Window.Location = New Point(x, y)
-            End If
             Dim flow As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
             For Each w In Def
                 Dim kv = w.Skip(2).Select(Function(s) s.Split({"="c}, 2)).ToDictionary(Function(s) s(0), Function(s) s(1))
@@ -166,7 +162,7 @@ Namespace Foxtable.WinForm
             Controls.Add(Grid)
             Controls.Add(Totals)
             AddHandler Grid.CellClick, Sub(s, e) If e.ColumnIndex = 0 AndAlso e.RowIndex >= 0 Then view.CheckRow(e.RowIndex)
-            AddHandler Grid.CellBeginEdit, Sub(s, e) e.Cancel = Not view.PrepareEdit(e.RowIndex, Grid.Columns(e.ColumnIndex).DataPropertyName)
+            AddHandler Grid.CellBeginEdit, Sub(s, e) e.Cancel = Not view.PrepareEdit()
             AddHandler Grid.CellFormatting, AddressOf Format
             AddHandler Grid.DataBindingComplete, Sub() Changed()
             AddHandler view.Changed, AddressOf Changed

@@ -65,14 +65,10 @@ Namespace Foxtable
     End Class
 
     Public Class RowColEventArgs
-        Public Table As Table
-        Public Row As Row
-        Public Col As Col
         Public Cancel As Boolean
     End Class
 
     Public Class DrawCellEventArgs
-        Public Table As Table
         Public Row As Row
         Public Col As Col
         Public Style As String
@@ -87,7 +83,7 @@ Namespace Foxtable.Syscmd
         Friend Shared ReadOnly Handlers As New Dictionary(Of String, MethodInfo)(StringComparer.OrdinalIgnoreCase)
         Friend Shared ReadOnly Styles As New Dictionary(Of String, Drawing.Color)
         Friend Shared ReadOnly Menu As New List(Of String())
-        Private Shared ReadOnly Connections As New Dictionary(Of String, Npgsql.NpgsqlConnection)(StringComparer.OrdinalIgnoreCase)
+        Friend Shared ReadOnly Connections As New Dictionary(Of String, Npgsql.NpgsqlConnection)(StringComparer.OrdinalIgnoreCase)
 
         ''' <summary>Opens a project file: its parts, connections, tables, styles, menu and forms.</summary>
         Public Shared Sub Open(file As String)
@@ -115,7 +111,7 @@ Namespace Foxtable.Syscmd
                         Connections(w(1)) = c
                     Case "table"
                         DataTableSet(w(1)) = New DataTable(w(1))
-                        TableSet(w(1)) = New Table(w(1), DataTableSet(w(1)), kv)
+                        TableSet(w(1)) = New Table(DataTableSet(w(1)), kv)
                     Case "style"
                         Styles(w(1)) = Drawing.Color.FromName(w(2))
                     Case "menu"
@@ -125,17 +121,13 @@ Namespace Foxtable.Syscmd
                         FormSet(w(1)) = form
                     Case Else
                         form.Def.Add(w)
-                        If w(0) = "Table" Then TableSet(form.Name & "_" & w(1)) = New Table(form.Name & "_" & w(1), DataTableSet(kv("table")), kv)
+                        If w(0) = "Table" Then TableSet(form.Name & "_" & w(1)) = New Table(DataTableSet(kv("table")), kv)
                 End Select
             Next
             For Each t In DataTableSet.Values
                 t.Load()
             Next
         End Sub
-
-        Friend Shared Function Connection(name As String) As Npgsql.NpgsqlConnection
-            Return Connections(name)
-        End Function
 
         ''' <summary>Calls the handler of that name in the parts; an error it raises is shown, as the host does.</summary>
         Public Shared Sub Raise(handler As String, e As Object)

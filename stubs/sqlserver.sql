@@ -10,3 +10,5 @@ $$;
 create or replace function getdate() returns timestamp language sql stable as $$ select localtimestamp $$;
 
 create or replace function month(d timestamp) returns integer language sql immutable as $$ select extract(month from d)::integer $$;
+
+create or replace function year(d timestamp) returns integer language sql immutable as $$ select extract(year from d)::integer $$;

@@ -49,7 +49,9 @@ Public Class ListTests
         Forms("增加用户").Controls("UserGroup").Value = "操作员"
         Assert.Equal({"增加用户失败,已经能存在同名用户!"}, Press("增加用户", "确定"))
         Forms("增加用户").Controls("UserName").Value = "李四"
+        Forms("增加用户").Controls("PassWord").Value = "8"
         Press("增加用户", "确定")
+        Assert.Matches("^[A-Za-z0-9+/]{22}==:[A-Za-z0-9+/]{43}=$", Sql("select password from users where name='李四'"))
         Assert.Equal({"admin", "李四"}, list.Items.Cast(Of String))
         Assert.Equal("李四", list.SelectedItem)
         Press("用户管理", "更改")
@@ -57,7 +59,8 @@ Public Class ListTests
         Forms("更改用户").Controls("UserGroup").Value = "会计"
         Forms("更改用户").Controls("PassWord").Value = "9"
         Assert.Empty(Press("更改用户", "确定"))
-        Assert.Equal("会计 9", Sql("select ""group"" || ' ' || password from users where name='王五'"))
+        Assert.Equal("会计", Sql("select ""group"" from users where name='王五'"))
+        Assert.Matches("^[A-Za-z0-9+/]{22}==:[A-Za-z0-9+/]{43}=$", Sql("select password from users where name='王五'"))
         Assert.Equal("王五", list.SelectedItem)
         list.SelectedIndex = 0
         Assert.Equal({"管理员不能删除!"}, Press("用户管理", "删除"))

@@ -13,15 +13,16 @@ Public Class MenuTests
         Bill("G", today.AddMonths(-1), "欠款", "1", "已结账")
         Bill("H", today.AddMonths(-1), "付款")
         Bill("I", today, "付款", "1", "已结账")
+        Bill("J", today, "欠款", "1", "已结账")
     End Sub
 
     <Theory>
     <InlineData("运单管理", "A,E,H,I")>
-    <InlineData("欠款录入", "C,D,G")>
+    <InlineData("欠款录入", "C,D,G,J")>
     <InlineData("欠款结算", "")>
     <InlineData("欠款未收回", "D")>
     <InlineData("付款未收回", "E")>
-    <InlineData("欠款已结", "F")>
+    <InlineData("欠款已结", "J")>
     <InlineData("日结账", Nothing)>
     <InlineData("购货单位", Nothing)>
     <InlineData("司机", Nothing)>

@@ -65,9 +65,9 @@ Public Module UserCode
     End Sub
 
     Sub ASu93Y0wMIMool0tQ(ByVal e As Foxtable.RibbonButtonEventArgs)
-        ' Month(Now) is joined in as a number, so in March this reads Month(billdate)=3 and
-        ' matches March of any year.
-        DataTables("hydj").LoadFilter = "Month(billdate)=" & Month(Now) & " and zffs='欠款' and jzbz='已结账' and shbz='1'"
+        ' Year(Now) and Month(Now) are joined in as numbers: in March 2026 this reads
+        ' Year(billdate)=2026 and Month(billdate)=3.
+        DataTables("hydj").LoadFilter = "Year(billdate)=" & Year(Now) & " and Month(billdate)=" & Month(Now) & " and zffs='欠款' and jzbz='已结账' and shbz='1'"
         DataTables("hydj").Load(True, Nothing)
         Forms("欠款已结").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub

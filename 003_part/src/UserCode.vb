@@ -219,7 +219,7 @@ Public Module UserCode
         End If
 
         endO.CommandText = "Update {Users} Set [Name] = '" & Replace(name, "'", "''") & "',[Group] = '" & Replace(grp, "'", "''")
-        endO.CommandText &= "', [Password] = '" & Replace(pwd, "'", "''") & "' Where [Name]= '" & Replace(nn, "'", "''") & "'"
+        endO.CommandText &= "', [Password] = '" & HashPassword(pwd) & "' Where [Name]= '" & Replace(nn, "'", "''") & "'"
         If endO.ExecuteNonQuery = 1 Then
             If OO_00oOO.Forms("用户管理").Opened Then
                 With OO_00oOO.Forms("用户管理").Controls("ListBox1")
@@ -686,7 +686,7 @@ Public Module UserCode
             Exit Sub
         End If
 
-        endO.CommandText = "Insert Into {Users} ([Name],[Group],[Password]) Values ('" & Replace(name, "'", "''") & "','" & Replace(grp, "'", "''") & "','" & Replace(pwd, "'", "''") & "')"
+        endO.CommandText = "Insert Into {Users} ([Name],[Group],[Password]) Values ('" & Replace(name, "'", "''") & "','" & Replace(grp, "'", "''") & "','" & HashPassword(pwd) & "')"
         If endO.ExecuteNonQuery = 1 Then
             If OO_00oOO.Forms("用户管理").Opened Then
                 With OO_00oOO.Forms("用户管理").Controls("ListBox1")
@@ -1120,4 +1120,13 @@ Public Module UserCode
     Sub ARPkxpOzYOm5WhgYr(ByVal e As Foxtable.ControlEventArgs)
         e.Form.Close()
     End Sub
+
+    ' A password is stored as its salted PBKDF2 hash, "salt:hash" in Base64.
+    Private Function HashPassword(ByVal pwd As String) As String
+        Dim salt(15) As Byte
+        Dim rng As New System.Security.Cryptography.RNGCryptoServiceProvider
+        rng.GetBytes(salt)
+        Dim kdf As New System.Security.Cryptography.Rfc2898DeriveBytes(pwd, salt, 100000, System.Security.Cryptography.HashAlgorithmName.SHA256)
+        Return Convert.ToBase64String(salt) & ":" & Convert.ToBase64String(kdf.GetBytes(32))
+    End Function
 End Module

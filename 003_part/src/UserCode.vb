@@ -12,26 +12,26 @@ Public Module UserCode
     Sub AE0cOnaNQ1oz0rV0d(ByVal e As Foxtable.ControlEventArgs)
         Dim c As New Foxtable.SQLCommand
         Dim n As String
-        n = OO_00oOO.Tables("运货单位_Table1").Current.item("name")
+        n = Tables("运货单位_Table1").Current.item("name")
         c.ConnectionName = "sqldb"
         c.CommandText = "select count(*) from {hydj} where shdw='" & Replace(n, "'", "''") & "'"
         If c.ExecuteScalar > 0 Then
             MessageBox.Show("运单表中已经使用这个数据,不能删除!")
         Else
-            OO_00oOO.Tables("运货单位_Table1").Current.Delete()
-            OO_00oOO.DataTables("yhdw").save()
+            Tables("运货单位_Table1").Current.Delete()
+            DataTables("yhdw").save()
             MessageBox.Show("删除成功!")
         End If
     End Sub
 
     Sub AgGj6oJq8HdBxlOfX(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer = 0
-        For Each checkedRow As Row In OO_00oOO.Tables("付款未收回_Table1").GetCheckedRows()
+        For Each checkedRow As Row In Tables("付款未收回_Table1").GetCheckedRows()
             i += 1
         Next
         If i > 1 Then
             MessageBox.Show("每次只能结算1张运单!")
-            OO_00oOO.Tables("付款未收回_Table1").ClearCheckedRows()
+            Tables("付款未收回_Table1").ClearCheckedRows()
             Exit Sub
         End If
         If i = 0 Then
@@ -42,23 +42,23 @@ Public Module UserCode
         Dim r, r1 As Row
         Dim dr As Foxtable.DataRow
         Dim drowpo As Integer
-        For Each r In OO_00oOO.Tables("付款未收回_Table1").GetCheckedRows()
+        For Each r In Tables("付款未收回_Table1").GetCheckedRows()
             r1 = r
             dr = r1.DataRow
-            drowpo = OO_00oOO.Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(dr)
             If drowpo >= 0 Then
-                OO_00oOO.Tables("hydj").Position = drowpo
+                Tables("hydj").Position = drowpo
             End If
         Next
 
-        If OO_00oOO.Tables("hydj").Current.item("jzbz") = "已结账" Then
+        If Tables("hydj").Current.item("jzbz") = "已结账" Then
             MessageBox.Show("此运单已经结账,请选择未结账的单据!")
             Exit Sub
         End If
 
-        OO_00oOO.Tables("hydj").Current.item("jzbz") = "已结账"
-        OO_00oOO.Tables("hydj").Current.save()
-        OO_00oOO.Tables("付款未收回_Table1").ClearCheckedRows()
+        Tables("hydj").Current.item("jzbz") = "已结账"
+        Tables("hydj").Current.save()
+        Tables("付款未收回_Table1").ClearCheckedRows()
         MessageBox.Show("此单据已处理完毕!")
 
 
@@ -81,12 +81,12 @@ Public Module UserCode
 
     Sub AsS1IndoAYXYNp55s(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer = 0
-        For Each checkedRow As Row In OO_00oOO.Tables("欠款未收回_Table1").GetCheckedRows()
+        For Each checkedRow As Row In Tables("欠款未收回_Table1").GetCheckedRows()
             i += 1
         Next
         If i > 1 Then
             MessageBox.Show("每次只能处理1张运单!")
-            OO_00oOO.Tables("欠款未收回_Table1").ClearCheckedRows()
+            Tables("欠款未收回_Table1").ClearCheckedRows()
             Exit Sub
         End If
         If i = 0 Then
@@ -97,39 +97,39 @@ Public Module UserCode
         Dim r, r1 As Row
         Dim dr As Foxtable.DataRow
         Dim drowpo As Integer
-        For Each r In OO_00oOO.Tables("欠款未收回_Table1").GetCheckedRows()
+        For Each r In Tables("欠款未收回_Table1").GetCheckedRows()
             r1 = r
             dr = r1.DataRow
-            drowpo = OO_00oOO.Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(dr)
             If drowpo >= 0 Then
-                OO_00oOO.Tables("hydj").Position = drowpo
+                Tables("hydj").Position = drowpo
             End If
         Next
 
 
-        OO_00oOO.Forms("收欠款").Open(Integer.MaxValue, Integer.MaxValue)
+        Forms("收欠款").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub
 
     Sub AbrTwHeNLMNrenYtp(ByVal e As Foxtable.FormEventArgs)
-        Dim mid As Integer = OO_00oOO.Tables("hydj").Current.item("_Identify")
-        Dim billno As String = OO_00oOO.Tables("hydj").Current.item("billno")
+        Dim mid As Integer = Tables("hydj").Current.item("_Identify")
+        Dim billno As String = Tables("hydj").Current.item("billno")
     End Sub
 
     Sub A4Ywdy00npz9Gi89W(ByVal e As Foxtable.FormEventArgs)
-        If OO_00oOO.Tables("hydj").Current.isnull("shdw") Then OO_00oOO.Tables("hydj").Current.Delete()
+        If Tables("hydj").Current.isnull("shdw") Then Tables("hydj").Current.Delete()
     End Sub
 
     Sub Au89pQ0e69MkA8LOH(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer = 0
-        For Each r In OO_00oOO.Tables("运单管理_Table1").GetCheckedRows()
+        For Each r In Tables("运单管理_Table1").GetCheckedRows()
             i += 1
         Next
         If i > 1 Then
             MessageBox.Show("每次只能打印1行!")
-            OO_00oOO.Tables("运单管理_Table1").ClearCheckedRows()
+            Tables("运单管理_Table1").ClearCheckedRows()
             Exit Sub
         End If
-        OO_00oOO.Forms("运单打印").Open(Integer.MaxValue, Integer.MaxValue)
+        Forms("运单打印").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub
 
     Sub AH2Kv2CiayQHpa8Vo(ByVal e As Foxtable.FormEventArgs)
@@ -139,22 +139,22 @@ Public Module UserCode
     End Sub
 
     Sub AwQ7qMoMztwqRBRmT(ByVal e As Foxtable.FormEventArgs)
-        OO_00oOO.DataTables("ghdw").Load()
-        OO_00oOO.Tables("购货单位_Table1").Cols("bm").Visible = False
+        DataTables("ghdw").Load()
+        Tables("购货单位_Table1").Cols("bm").Visible = False
 
     End Sub
 
     Sub AqnPOQDYXEGq0uJAQ(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer = 0
-        For Each r In OO_00oOO.Tables("欠款录入_Table1").GetCheckedRows()
+        For Each r In Tables("欠款录入_Table1").GetCheckedRows()
             i += 1
         Next
         If i > 1 Then
             MessageBox.Show("每次只能打印1行!")
-            OO_00oOO.Tables("欠款录入_Table1").ClearCheckedRows()
+            Tables("欠款录入_Table1").ClearCheckedRows()
             Exit Sub
         End If
-        OO_00oOO.Forms("运单打印").Open(Integer.MaxValue, Integer.MaxValue)
+        Forms("运单打印").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub
 
     Sub AczZSBusMjuXT115Z(ByVal e As Foxtable.FormEventArgs)
@@ -164,8 +164,8 @@ Public Module UserCode
         Dim f As String
         f = "billdate ='" & t & "'"
         f += " and zffs = '付款'"
-        OO_00oOO.DataTables("hydj").LoadFilter = f
-        OO_00oOO.DataTables("hydj").Load()
+        DataTables("hydj").LoadFilter = f
+        DataTables("hydj").Load()
         Dim s1 As New SubtotalGroup
         s1.Aggregate = AggregateEnum.Sum
         s1.GroupOn = "billdate"
@@ -174,7 +174,7 @@ Public Module UserCode
         s1.Caption = "{0}日 小计"
 
 
-        With OO_00oOO.Tables("日结账_Table1")
+        With Tables("日结账_Table1")
             .SubtotalGroups.Clear()
             .SubtotalGroups.Add(s1)
             .Subtotal()
@@ -182,8 +182,8 @@ Public Module UserCode
     End Sub
 
     Sub AbD26gLFPhFEpibE1(ByVal e As Foxtable.FormEventArgs)
-        OO_00oOO.DataTables("sj").Load()
-        OO_00oOO.Tables("司机_Table1").Cols("bm").Visible = False
+        DataTables("sj").Load()
+        Tables("司机_Table1").Cols("bm").Visible = False
     End Sub
 
     Sub AqKLy4g9SqBQIfHn1(ByVal e As Foxtable.FormEventArgs)
@@ -221,8 +221,8 @@ Public Module UserCode
         endO.CommandText = "Update {Users} Set [Name] = '" & Replace(name, "'", "''") & "',[Group] = '" & Replace(grp, "'", "''")
         endO.CommandText &= "', [Password] = '" & HashPassword(pwd) & "' Where [Name]= '" & Replace(nn, "'", "''") & "'"
         If endO.ExecuteNonQuery = 1 Then
-            If OO_00oOO.Forms("用户管理").Opened Then
-                With OO_00oOO.Forms("用户管理").Controls("ListBox1")
+            If Forms("用户管理").Opened Then
+                With Forms("用户管理").Controls("ListBox1")
                     .Items(.SelectedIndex) = name
                 End With
             End If
@@ -233,20 +233,20 @@ Public Module UserCode
     End Sub
 
     Sub AQBtn33hDkEELemMN(ByVal e As Foxtable.FormEventArgs)
-        e.Form.Text = e.Form.Text & "-" & OO_00oOO.Forms("用户管理").Controls("ListBox1").SelectedItem
+        e.Form.Text = e.Form.Text & "-" & Forms("用户管理").Controls("ListBox1").SelectedItem
     End Sub
 
     Sub A17LRiHTQ76x8FTmB(ByVal e As Foxtable.ControlEventArgs)
         Dim c As New Foxtable.SQLCommand
         Dim n As String
-        n = OO_00oOO.Tables("司机_Table1").Current.item("name")
+        n = Tables("司机_Table1").Current.item("name")
         c.ConnectionName = "sqldb"
         c.CommandText = "select count(*) from {hydj} where sj='" & Replace(n, "'", "''") & "'"
         If c.ExecuteScalar > 0 Then
             MessageBox.Show("运单表中已经使用这个数据,不能删除!")
         Else
-            OO_00oOO.Tables("司机_Table1").Current.Delete()
-            OO_00oOO.DataTables("sj").save()
+            Tables("司机_Table1").Current.Delete()
+            DataTables("sj").save()
             MessageBox.Show("删除成功!")
         End If
     End Sub
@@ -264,16 +264,16 @@ Public Module UserCode
             f += " and shdw = '" & Replace(ss, "'", "''") & "'"
         End If
 
-        OO_00oOO.DataTables("hydj").LoadFilter = f
-        OO_00oOO.DataTables("hydj").Load()
-        If OO_00oOO.Tables("hydj").Rows.Count > 0 Then
+        DataTables("hydj").LoadFilter = f
+        DataTables("hydj").Load()
+        If Tables("hydj").Rows.Count > 0 Then
             Dim s1 As New SubtotalGroup
             s1.Aggregate = AggregateEnum.Sum
             s1.GroupOn = "shdw"
             s1.TotalOn = "hk,yf"
             s1.DateGroup = DateGroupEnum.Year
             s1.Caption = "{0} 年合计"
-            With OO_00oOO.Tables("欠款结算_Table1")
+            With Tables("欠款结算_Table1")
                 .SubtotalGroups.Clear()
                 .SubtotalGroups.Add(s1)
                 .Subtotal()
@@ -284,8 +284,8 @@ Public Module UserCode
             s1.GroupOn = "*"
             s1.TotalOn = "hk,yf"
             s1.Caption = "总计"
-            OO_00oOO.Tables("欠款结算_Table1").SubtotalGroups.Add(s1)
-            OO_00oOO.Tables("欠款结算_Table1").Subtotal()
+            Tables("欠款结算_Table1").SubtotalGroups.Add(s1)
+            Tables("欠款结算_Table1").Subtotal()
 
         End If
 
@@ -301,17 +301,17 @@ Public Module UserCode
 
     Sub Af1gNj4gPPMhP5Not(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer = 0
-        For Each checkedRow As Row In OO_00oOO.Tables("运单管理_Table1").GetCheckedRows()
+        For Each checkedRow As Row In Tables("运单管理_Table1").GetCheckedRows()
             i += 1
         Next
         If i > 1 Then
             MessageBox.Show("每次只能删除1行!")
-            OO_00oOO.Tables("运单管理_Table1").ClearCheckedRows()
+            Tables("运单管理_Table1").ClearCheckedRows()
             Exit Sub
         End If
 
         Dim r As Row
-        For Each r In OO_00oOO.Tables("运单管理_Table1").GetCheckedRows()
+        For Each r In Tables("运单管理_Table1").GetCheckedRows()
             If r.Item("shbz") = "1" Then
                 MessageBox.Show("已经审核的单据不允许删除!")
             Else
@@ -326,12 +326,12 @@ Public Module UserCode
 
     Sub AZquiXPU6KvZtehoT(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer = 0
-        For Each checkedRow As Row In OO_00oOO.Tables("欠款结算_Table1").GetCheckedRows()
+        For Each checkedRow As Row In Tables("欠款结算_Table1").GetCheckedRows()
             i += 1
         Next
         If i > 1 Then
             MessageBox.Show("每次只能结算1张运单!")
-            OO_00oOO.Tables("欠款结算_Table1").ClearCheckedRows()
+            Tables("欠款结算_Table1").ClearCheckedRows()
             Exit Sub
         End If
         If i = 0 Then
@@ -342,36 +342,36 @@ Public Module UserCode
         Dim r, r1 As Row
         Dim dr As Foxtable.DataRow
         Dim drowpo As Integer
-        For Each r In OO_00oOO.Tables("欠款结算_Table1").GetCheckedRows()
+        For Each r In Tables("欠款结算_Table1").GetCheckedRows()
             r1 = r
             dr = r1.DataRow
-            drowpo = OO_00oOO.Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(dr)
             If drowpo >= 0 Then
-                OO_00oOO.Tables("hydj").Position = drowpo
+                Tables("hydj").Position = drowpo
             End If
         Next
 
-        If OO_00oOO.Tables("hydj").Current.item("jzbz") = "已结账" Then
+        If Tables("hydj").Current.item("jzbz") = "已结账" Then
             MessageBox.Show("此运单已经结账,请选择未结账的单据!")
             Exit Sub
         End If
 
-        OO_00oOO.Forms("结算明细").Open(Integer.MaxValue, Integer.MaxValue)
+        Forms("结算明细").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub
 
     Sub Axx3OoIo3qKTR8JGf(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer = 0
-        For Each checkedRow As Row In OO_00oOO.Tables("欠款录入_Table1").GetCheckedRows()
+        For Each checkedRow As Row In Tables("欠款录入_Table1").GetCheckedRows()
             i += 1
         Next
         If i > 1 Then
             MessageBox.Show("每次只能删除1行!")
-            OO_00oOO.Tables("欠款录入_Table1").ClearCheckedRows()
+            Tables("欠款录入_Table1").ClearCheckedRows()
             Exit Sub
         End If
 
         Dim r As Row
-        For Each r In OO_00oOO.Tables("欠款录入_Table1").GetCheckedRows()
+        For Each r In Tables("欠款录入_Table1").GetCheckedRows()
             If r.Item("shbz") = "1" Then
                 MessageBox.Show("已经审核的单据不允许删除!")
             Else
@@ -385,20 +385,20 @@ Public Module UserCode
 
     Sub AUSfEl7EGDXc1qRrI(ByVal e As Foxtable.FormEventArgs)
         Dim an1, an2, an3 As Double
-        an1 = OO_00oOO.Tables("hydj").Current.Item("hk")
-        an2 = OO_00oOO.Tables("hydj").Current.Item("yf")
+        an1 = Tables("hydj").Current.Item("hk")
+        an2 = Tables("hydj").Current.Item("yf")
         an3 = an1 - an2
         e.Form.Controls("TextBox10").value = CStr(an3)
     End Sub
 
     Sub AjDcg9DjItjAWZTye(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer = 0
-        For Each checkedRow As Row In OO_00oOO.Tables("欠款已结_Table1").GetCheckedRows()
+        For Each checkedRow As Row In Tables("欠款已结_Table1").GetCheckedRows()
             i += 1
         Next
         If i > 1 Then
             MessageBox.Show("每次只能打印1张运单!")
-            OO_00oOO.Tables("欠款已结_Table1").ClearCheckedRows()
+            Tables("欠款已结_Table1").ClearCheckedRows()
             Exit Sub
         End If
         If i = 0 Then
@@ -409,15 +409,15 @@ Public Module UserCode
         Dim r, r1 As Row
         Dim dr As Foxtable.DataRow
         Dim drowpo As Integer
-        For Each r In OO_00oOO.Tables("欠款已结_Table1").GetCheckedRows()
+        For Each r In Tables("欠款已结_Table1").GetCheckedRows()
             r1 = r
             dr = r1.DataRow
-            drowpo = OO_00oOO.Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(dr)
             If drowpo >= 0 Then
-                OO_00oOO.Tables("hydj").Position = drowpo
+                Tables("hydj").Position = drowpo
             End If
         Next
-        OO_00oOO.Forms("结算打印").Open(Integer.MaxValue, Integer.MaxValue)
+        Forms("结算打印").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub
 
     Sub AvCNJOxzemuZdaG3C(ByVal e As Foxtable.ControlEventArgs)
@@ -441,7 +441,7 @@ Public Module UserCode
 
     Sub ArKP9e5HmZxprRVYO(ByVal e As Foxtable.ControlEventArgs)
         If e.Form.Controls("TextBox1").Value = "" Then
-            Dim newRow As Row = OO_00oOO.Tables("ghdw").Current  '获取正在添加的行
+            Dim newRow As Row = Tables("ghdw").Current  '获取正在添加的行
             newRow.Reject()
 
         End If
@@ -461,10 +461,10 @@ Public Module UserCode
         End If
 
 
-        OO_00oOO.DataTables("hydj").LoadFilter = filter
-        OO_00oOO.DataTables("hydj").Load()
-        OO_00oOO.Tables("付款未收回_Table1").Sort = "billdate DESC"
-        If OO_00oOO.Tables("付款未收回_Table1").Rows.Count > 0 Then
+        DataTables("hydj").LoadFilter = filter
+        DataTables("hydj").Load()
+        Tables("付款未收回_Table1").Sort = "billdate DESC"
+        If Tables("付款未收回_Table1").Rows.Count > 0 Then
             Dim s1 As New SubtotalGroup
             s1.Aggregate = AggregateEnum.Sum
             s1.GroupOn = "shdw"
@@ -472,7 +472,7 @@ Public Module UserCode
             s1.DateGroup = DateGroupEnum.Year
             s1.Caption = "{0} 年合计"
 
-            With OO_00oOO.Tables("付款未收回_Table1")
+            With Tables("付款未收回_Table1")
                 .SubtotalGroups.Clear()
                 .SubtotalGroups.Add(s1)
                 .Subtotal()
@@ -483,8 +483,8 @@ Public Module UserCode
             s1.GroupOn = "*"
             s1.TotalOn = "hk,yf"
             s1.Caption = "总计"
-            OO_00oOO.Tables("付款未收回_Table1").SubtotalGroups.Add(s1)
-            OO_00oOO.Tables("付款未收回_Table1").Subtotal()
+            Tables("付款未收回_Table1").SubtotalGroups.Add(s1)
+            Tables("付款未收回_Table1").Subtotal()
 
         End If
 
@@ -496,25 +496,25 @@ Public Module UserCode
     End Sub
 
     Sub Ah8kMyxjPhucjz7Qk(ByVal e As Foxtable.FormEventArgs)
-        Dim mid As Integer = OO_00oOO.Tables("hydj").Current.item("_Identify")
-        Dim billno As String = OO_00oOO.Tables("hydj").Current.item("billno")
+        Dim mid As Integer = Tables("hydj").Current.item("_Identify")
+        Dim billno As String = Tables("hydj").Current.item("billno")
 
 
     End Sub
 
     Sub AowF8ulT1jaFseoVp(ByVal e As Foxtable.FormEventArgs)
-        If OO_00oOO.Tables("hydj").Current.isnull("shdw") Then OO_00oOO.Tables("hydj").Current.Delete()
+        If Tables("hydj").Current.isnull("shdw") Then Tables("hydj").Current.Delete()
     End Sub
 
     Sub A9MqUz5IctlccgiqW(ByVal e As Foxtable.FormEventArgs)
-        If OO_00oOO.Tables("欠款未收回_Table1").Rows.Count > 0 Then
+        If Tables("欠款未收回_Table1").Rows.Count > 0 Then
             Dim s1 As New SubtotalGroup
             s1.Aggregate = AggregateEnum.Sum
             s1.GroupOn = "shdw"
             s1.TotalOn = "hk,yf"
             s1.DateGroup = DateGroupEnum.Year
             s1.Caption = "{0} 年合计"
-            With OO_00oOO.Tables("欠款未收回_Table1")
+            With Tables("欠款未收回_Table1")
                 .SubtotalGroups.Clear()
                 .SubtotalGroups.Add(s1)
                 .Subtotal()
@@ -525,8 +525,8 @@ Public Module UserCode
             s1.GroupOn = "*"
             s1.TotalOn = "hk,yf"
             s1.Caption = "总计"
-            OO_00oOO.Tables("欠款未收回_Table1").SubtotalGroups.Add(s1)
-            OO_00oOO.Tables("欠款未收回_Table1").Subtotal()
+            Tables("欠款未收回_Table1").SubtotalGroups.Add(s1)
+            Tables("欠款未收回_Table1").Subtotal()
 
         End If
 
@@ -551,12 +551,12 @@ Public Module UserCode
     Sub AUHn9PJcT6amtMUSp(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer
         Dim r As Row
-        For Each r In OO_00oOO.Tables("欠款录入_Table1").GetCheckedRows()
+        For Each r In Tables("欠款录入_Table1").GetCheckedRows()
             r.Item("shbz") = "0"
             r.Save()
             i += 1
         Next
-        OO_00oOO.Tables("欠款录入_Table1").ClearCheckedRows()
+        Tables("欠款录入_Table1").ClearCheckedRows()
         MessageBox.Show("审核完成!共反审核" & i & "条数据")
     End Sub
 
@@ -575,10 +575,10 @@ Public Module UserCode
             f += " and zffs = '" & Replace(ssd, "'", "''") & "'"
         End If
 
-        OO_00oOO.DataTables("hydj").LoadFilter = f
-        OO_00oOO.DataTables("hydj").Load()
-        OO_00oOO.Tables("欠款录入_Table1").Sort = "billdate DESC,billno DESC"
-        If OO_00oOO.Tables("欠款录入_Table1").Rows.Count > 0 Then
+        DataTables("hydj").LoadFilter = f
+        DataTables("hydj").Load()
+        Tables("欠款录入_Table1").Sort = "billdate DESC,billno DESC"
+        If Tables("欠款录入_Table1").Rows.Count > 0 Then
 
 
             Dim s1 As New SubtotalGroup
@@ -587,7 +587,7 @@ Public Module UserCode
             s1.TotalOn = "hk,yf"
             s1.Caption = "总计"
 
-            With OO_00oOO.Tables("欠款录入_Table1")
+            With Tables("欠款录入_Table1")
                 .SubtotalGroups.Clear()
                 .SubtotalGroups.Add(s1)
                 .Subtotal()
@@ -611,10 +611,10 @@ Public Module UserCode
         If ssd <> "" Then
             f += " and zffs = '" & Replace(ssd, "'", "''") & "'"
         End If
-        OO_00oOO.DataTables("hydj").LoadFilter = f
-        OO_00oOO.DataTables("hydj").Load()
-        OO_00oOO.Tables("运单管理_Table1").Sort = "billdate DESC,billno DESC"
-        If OO_00oOO.Tables("运单管理_Table1").Rows.Count > 0 Then
+        DataTables("hydj").LoadFilter = f
+        DataTables("hydj").Load()
+        Tables("运单管理_Table1").Sort = "billdate DESC,billno DESC"
+        If Tables("运单管理_Table1").Rows.Count > 0 Then
 
             Dim s1 As New SubtotalGroup
             s1.Aggregate = AggregateEnum.Sum
@@ -622,7 +622,7 @@ Public Module UserCode
             s1.TotalOn = "hk,yf"
             s1.Caption = "总计"
 
-            With OO_00oOO.Tables("运单管理_Table1")
+            With Tables("运单管理_Table1")
                 .SubtotalGroups.Clear()
                 .SubtotalGroups.Add(s1)
                 .Subtotal()
@@ -634,12 +634,12 @@ Public Module UserCode
     Sub An8ZDd2w0KyNMAizK(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer
         Dim r As Row
-        For Each r In OO_00oOO.Tables("运单管理_Table1").GetCheckedRows()
+        For Each r In Tables("运单管理_Table1").GetCheckedRows()
             r.Item("shbz") = "0"
             r.Save()
             i += 1
         Next
-        OO_00oOO.Tables("运单管理_Table1").ClearCheckedRows()
+        Tables("运单管理_Table1").ClearCheckedRows()
         MessageBox.Show("审核完成!共反审核" & i & "条数据")
     End Sub
 
@@ -655,7 +655,7 @@ Public Module UserCode
 
     Sub ADpiC6wNK0ZqliOae(ByVal e As Foxtable.ControlEventArgs)
         If e.Form.Controls("TextBox1").Value = "" Then
-            Dim newRow As Row = OO_00oOO.Tables("yhdw").Current  '获取正在添加的行
+            Dim newRow As Row = Tables("yhdw").Current  '获取正在添加的行
             newRow.Reject()
         End If
         e.Form.Close()
@@ -663,7 +663,7 @@ Public Module UserCode
 
     Sub AQN7AyvuIqjWNuxsA(ByVal e As Foxtable.ControlEventArgs)
         If e.Form.Controls("ListBox1").SelectedIndex >= 0 Then
-            OO_00oOO.Forms("更改用户").Open(Integer.MaxValue, Integer.MaxValue)
+            Forms("更改用户").Open(Integer.MaxValue, Integer.MaxValue)
             e.Form.Controls("ListBox1").Select()
         End If
     End Sub
@@ -688,8 +688,8 @@ Public Module UserCode
 
         endO.CommandText = "Insert Into {Users} ([Name],[Group],[Password]) Values ('" & Replace(name, "'", "''") & "','" & Replace(grp, "'", "''") & "','" & HashPassword(pwd) & "')"
         If endO.ExecuteNonQuery = 1 Then
-            If OO_00oOO.Forms("用户管理").Opened Then
-                With OO_00oOO.Forms("用户管理").Controls("ListBox1")
+            If Forms("用户管理").Opened Then
+                With Forms("用户管理").Controls("ListBox1")
                     .Items.Add(name)
                     .SelectedIndex = .Items.Count - 1
                 End With
@@ -703,12 +703,12 @@ Public Module UserCode
         If fkfs = "" Then
             MessageBox.Show("请选择付款方式!")
         Else
-            OO_00oOO.Tables("hydj").Current.item("jzbz") = "已结账"
-            OO_00oOO.Tables("hydj").Current.item("fkfs") = fkfs
-            OO_00oOO.Tables("hydj").Current.item("xgsj") = Date.Now
-            OO_00oOO.Tables("hydj").Current.save()
-            OO_00oOO.Forms("结算打印").Open(Integer.MaxValue, Integer.MaxValue)
-            OO_00oOO.Tables("欠款结算_Table1").ClearCheckedRows()
+            Tables("hydj").Current.item("jzbz") = "已结账"
+            Tables("hydj").Current.item("fkfs") = fkfs
+            Tables("hydj").Current.item("xgsj") = Date.Now
+            Tables("hydj").Current.save()
+            Forms("结算打印").Open(Integer.MaxValue, Integer.MaxValue)
+            Tables("欠款结算_Table1").ClearCheckedRows()
             e.Form.Close()
         End If
     End Sub
@@ -726,7 +726,7 @@ Public Module UserCode
     Sub Am8NltLwt8Ooyj3YC(ByVal e As Foxtable.ControlEventArgs)
         Dim hkc, yfc, sfc As Double
         Dim i As Integer = 0
-        For Each checkedRow As Row In OO_00oOO.Tables("欠款结算_Table1").GetCheckedRows()
+        For Each checkedRow As Row In Tables("欠款结算_Table1").GetCheckedRows()
             If checkedRow.Item("jzbz") = "已结账" Then
                 MessageBox.Show("选择的单据中有已结账的,请检查并重新选择")
                 Exit Sub
@@ -739,7 +739,7 @@ Public Module UserCode
         End If
 
         Dim r As Row
-        For Each r In OO_00oOO.Tables("欠款结算_Table1").GetCheckedRows()
+        For Each r In Tables("欠款结算_Table1").GetCheckedRows()
             r.Item("fkfs") = "现金"
             r.Item("xgsj") = Date.Now
             r.Item("jzbz") = "已结账"
@@ -797,7 +797,7 @@ Public Module UserCode
         Next
         sfc = hkc - yfc
         MessageBox.Show("本次结算【货款总计:" & hkc & "】,【欠运费总计:" & yfc & "】,【实付总计:" & sfc & "】")
-        OO_00oOO.Tables("欠款结算_Table1").ClearCheckedRows()
+        Tables("欠款结算_Table1").ClearCheckedRows()
     End Sub
 
     Sub AJIF9zpOTjBi2JvgU(ByVal e As Foxtable.ControlEventArgs)
@@ -812,17 +812,17 @@ Public Module UserCode
     End Sub
 
     Sub A52kqpyK08z4Sd8XJ(ByVal e As Foxtable.ControlEventArgs)
-        OO_00oOO.Tables("hydj").Current.item("jzbz") = "未结帐"
-        OO_00oOO.Tables("hydj").Current.save()
-        OO_00oOO.Tables("欠款未收回_Table1").ClearCheckedRows()
-        If OO_00oOO.Tables("欠款未收回_Table1").Rows.Count > 0 Then
+        Tables("hydj").Current.item("jzbz") = "未结帐"
+        Tables("hydj").Current.save()
+        Tables("欠款未收回_Table1").ClearCheckedRows()
+        If Tables("欠款未收回_Table1").Rows.Count > 0 Then
             Dim s1 As New SubtotalGroup
             s1.Aggregate = AggregateEnum.Sum
             s1.GroupOn = "shdw"
             s1.TotalOn = "hk,yf"
             s1.DateGroup = DateGroupEnum.Year
             s1.Caption = "{0} 年合计"
-            With OO_00oOO.Tables("欠款未收回_Table1")
+            With Tables("欠款未收回_Table1")
                 .SubtotalGroups.Clear()
                 .SubtotalGroups.Add(s1)
                 .Subtotal()
@@ -850,14 +850,14 @@ Public Module UserCode
     Sub AqYTolyWGgfohNX9n(ByVal e As Foxtable.ControlEventArgs)
         Dim c As New Foxtable.SQLCommand
         Dim n As String
-        n = OO_00oOO.Tables("购货单位_Table1").Current.item("name")
+        n = Tables("购货单位_Table1").Current.item("name")
         c.ConnectionName = "sqldb"
         c.CommandText = "select count(*) from {hydj} where ghdw='" & Replace(n, "'", "''") & "'"
         If c.ExecuteScalar > 0 Then
             MessageBox.Show("运单表中已经使用这个数据,不能删除!")
         Else
-            OO_00oOO.Tables("购货单位_Table1").Current.Delete()
-            OO_00oOO.DataTables("ghdw").save()
+            Tables("购货单位_Table1").Current.Delete()
+            DataTables("ghdw").save()
             MessageBox.Show("删除成功!")
         End If
     End Sub
@@ -865,12 +865,12 @@ Public Module UserCode
     Sub ARd9vpVoPCVLBGHjD(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer
         Dim r As Row
-        For Each r In OO_00oOO.Tables("欠款录入_Table1").GetCheckedRows()
+        For Each r In Tables("欠款录入_Table1").GetCheckedRows()
             r.Item("shbz") = "1"
             r.Save()
             i += 1
         Next
-        OO_00oOO.Tables("欠款录入_Table1").ClearCheckedRows()
+        Tables("欠款录入_Table1").ClearCheckedRows()
         MessageBox.Show("审核完成!共审核" & i & "条数据")
     End Sub
 
@@ -884,16 +884,16 @@ Public Module UserCode
         End If
 
 
-        OO_00oOO.DataTables("hydj").LoadFilter = filter
-        OO_00oOO.DataTables("hydj").Load()
-        If OO_00oOO.Tables("hydj").Rows.Count > 0 Then
+        DataTables("hydj").LoadFilter = filter
+        DataTables("hydj").Load()
+        If Tables("hydj").Rows.Count > 0 Then
             Dim s1 As New SubtotalGroup
             s1.Aggregate = AggregateEnum.Sum
             s1.GroupOn = "shdw"
             s1.TotalOn = "hk,yf"
             s1.DateGroup = DateGroupEnum.Year
             s1.Caption = "{0} 年合计"
-            With OO_00oOO.Tables("欠款未收回_Table1")
+            With Tables("欠款未收回_Table1")
                 .SubtotalGroups.Clear()
                 .SubtotalGroups.Add(s1)
                 .Subtotal()
@@ -904,8 +904,8 @@ Public Module UserCode
             s1.GroupOn = "*"
             s1.TotalOn = "hk,yf"
             s1.Caption = "总计"
-            OO_00oOO.Tables("欠款未收回_Table1").SubtotalGroups.Add(s1)
-            OO_00oOO.Tables("欠款未收回_Table1").Subtotal()
+            Tables("欠款未收回_Table1").SubtotalGroups.Add(s1)
+            Tables("欠款未收回_Table1").Subtotal()
 
         End If
 
@@ -914,12 +914,12 @@ Public Module UserCode
     Sub AasYiLikagHaPwRVe(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer
         Dim r As Row
-        For Each r In OO_00oOO.Tables("运单管理_Table1").GetCheckedRows()
+        For Each r In Tables("运单管理_Table1").GetCheckedRows()
             r.Item("shbz") = "1"
             r.Save()
             i += 1
         Next
-        OO_00oOO.Tables("运单管理_Table1").ClearCheckedRows()
+        Tables("运单管理_Table1").ClearCheckedRows()
         MessageBox.Show("审核完成!共审核" & i & "条数据")
     End Sub
 
@@ -928,7 +928,7 @@ Public Module UserCode
     End Sub
 
     Sub AU37AWb1EdaNWuH66(ByVal e As Foxtable.ControlEventArgs)
-        OO_00oOO.Forms("增加用户").Open(Integer.MaxValue, Integer.MaxValue)
+        Forms("增加用户").Open(Integer.MaxValue, Integer.MaxValue)
         e.Form.Controls("ListBox1").Select()
     End Sub
 
@@ -939,8 +939,8 @@ Public Module UserCode
     End Sub
 
     Sub AH86fMAGul2grB6qW(ByVal e As Foxtable.FormEventArgs)
-        OO_00oOO.DataTables("yhdw").Load()
-        OO_00oOO.Tables("运货单位_Table1").Cols("bm").Visible = False
+        DataTables("yhdw").Load()
+        Tables("运货单位_Table1").Cols("bm").Visible = False
     End Sub
 
     Sub AzCU8zufPC69ULple(ByVal e As Foxtable.ControlEventArgs)
@@ -956,16 +956,16 @@ Public Module UserCode
             f += " and shdw = '" & Replace(ss, "'", "''") & "'"
         End If
 
-        OO_00oOO.DataTables("hydj").LoadFilter = f
-        OO_00oOO.DataTables("hydj").Load()
-        If OO_00oOO.Tables("hydj").Rows.Count > 0 Then
+        DataTables("hydj").LoadFilter = f
+        DataTables("hydj").Load()
+        If Tables("hydj").Rows.Count > 0 Then
             Dim s1 As New SubtotalGroup
             s1.Aggregate = AggregateEnum.Sum
             s1.GroupOn = "shdw"
             s1.TotalOn = "hk,yf"
             s1.DateGroup = DateGroupEnum.Year
             s1.Caption = "{0} 年合计"
-            With OO_00oOO.Tables("欠款已结_Table1")
+            With Tables("欠款已结_Table1")
                 .SubtotalGroups.Clear()
                 .SubtotalGroups.Add(s1)
                 .Subtotal()
@@ -976,22 +976,22 @@ Public Module UserCode
             s1.GroupOn = "*"
             s1.TotalOn = "hk,yf"
             s1.Caption = "总计"
-            OO_00oOO.Tables("欠款已结_Table1").SubtotalGroups.Add(s1)
-            OO_00oOO.Tables("欠款已结_Table1").Subtotal()
+            Tables("欠款已结_Table1").SubtotalGroups.Add(s1)
+            Tables("欠款已结_Table1").Subtotal()
 
         End If
 
     End Sub
 
     Sub A1MUiua3FlDVvYKpv(ByVal e As Foxtable.FormEventArgs)
-        If OO_00oOO.Tables("付款未收回_Table1").Rows.Count > 0 Then
+        If Tables("付款未收回_Table1").Rows.Count > 0 Then
             Dim s1 As New SubtotalGroup
             s1.Aggregate = AggregateEnum.Sum
             s1.GroupOn = "shdw"
             s1.TotalOn = "hk,yf"
             s1.DateGroup = DateGroupEnum.Year
             s1.Caption = "{0} 年合计"
-            With OO_00oOO.Tables("付款未收回_Table1")
+            With Tables("付款未收回_Table1")
                 .SubtotalGroups.Clear()
                 .SubtotalGroups.Add(s1)
                 .Subtotal()
@@ -1002,20 +1002,20 @@ Public Module UserCode
             s1.GroupOn = "*"
             s1.TotalOn = "hk,yf"
             s1.Caption = "总计"
-            OO_00oOO.Tables("付款未收回_Table1").SubtotalGroups.Add(s1)
-            OO_00oOO.Tables("付款未收回_Table1").Subtotal()
+            Tables("付款未收回_Table1").SubtotalGroups.Add(s1)
+            Tables("付款未收回_Table1").Subtotal()
 
         End If
     End Sub
 
     Sub ATTxTsn6G44Ipukmy(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer = 0
-        For Each checkedRow As Row In OO_00oOO.Tables("欠款结算_Table1").GetCheckedRows()
+        For Each checkedRow As Row In Tables("欠款结算_Table1").GetCheckedRows()
             i += 1
         Next
         If i > 1 Then
             MessageBox.Show("每次只能结算1张运单!")
-            OO_00oOO.Tables("欠款结算_Table1").ClearCheckedRows()
+            Tables("欠款结算_Table1").ClearCheckedRows()
             Exit Sub
         End If
         If i = 0 Then
@@ -1026,30 +1026,30 @@ Public Module UserCode
         Dim r, r1 As Row
         Dim dr As Foxtable.DataRow
         Dim drowpo As Integer
-        For Each r In OO_00oOO.Tables("欠款结算_Table1").GetCheckedRows()
+        For Each r In Tables("欠款结算_Table1").GetCheckedRows()
             r1 = r
             dr = r1.DataRow
-            drowpo = OO_00oOO.Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(dr)
             If drowpo >= 0 Then
-                OO_00oOO.Tables("hydj").Position = drowpo
+                Tables("hydj").Position = drowpo
             End If
         Next
 
-        If OO_00oOO.Tables("hydj").Current.item("jzbz") = "已结账" Then
+        If Tables("hydj").Current.item("jzbz") = "已结账" Then
             MessageBox.Show("此运单已经结账,请选择未结账的单据!")
             Exit Sub
         End If
-        OO_00oOO.Forms("结算明细").Open(Integer.MaxValue, Integer.MaxValue)
+        Forms("结算明细").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub
 
     Sub A6RqeSCG77BsrhcOT(ByVal e As Foxtable.ControlEventArgs)
         Dim i As Integer = 0
-        For Each checkedRow As Row In OO_00oOO.Tables("欠款结算_Table1").GetCheckedRows()
+        For Each checkedRow As Row In Tables("欠款结算_Table1").GetCheckedRows()
             i += 1
         Next
         If i > 1 Then
             MessageBox.Show("每次只能打印1张运单!")
-            OO_00oOO.Tables("欠款结算_Table1").ClearCheckedRows()
+            Tables("欠款结算_Table1").ClearCheckedRows()
             Exit Sub
         End If
         If i = 0 Then
@@ -1060,15 +1060,15 @@ Public Module UserCode
         Dim r, r1 As Row
         Dim dr As Foxtable.DataRow
         Dim drowpo As Integer
-        For Each r In OO_00oOO.Tables("欠款结算_Table1").GetCheckedRows()
+        For Each r In Tables("欠款结算_Table1").GetCheckedRows()
             r1 = r
             dr = r1.DataRow
-            drowpo = OO_00oOO.Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(dr)
             If drowpo >= 0 Then
-                OO_00oOO.Tables("hydj").Position = drowpo
+                Tables("hydj").Position = drowpo
             End If
         Next
-        OO_00oOO.Forms("结算打印").Open(Integer.MaxValue, Integer.MaxValue)
+        Forms("结算打印").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub
 
     Sub AdQcRksX8CCSeVjpv(ByVal e As Foxtable.ControlEventArgs)
@@ -1080,7 +1080,7 @@ Public Module UserCode
 
     Sub Ajqi4VEWcIBMQ0pbu(ByVal e As Foxtable.ControlEventArgs)
         If e.Form.Controls("TextBox1").Value = "" Then
-            OO_00oOO.Tables("sj").Current.Delete()
+            Tables("sj").Current.Delete()
         End If
         e.Form.Close()
     End Sub
@@ -1097,8 +1097,8 @@ Public Module UserCode
 
         f = "billdate ='" & t & "'"
         f += " and zffs = '付款'"
-        OO_00oOO.DataTables("hydj").LoadFilter = f
-        OO_00oOO.DataTables("hydj").Load()
+        DataTables("hydj").LoadFilter = f
+        DataTables("hydj").Load()
 
         Dim s1 As New SubtotalGroup
         s1.Aggregate = AggregateEnum.Sum
@@ -1108,7 +1108,7 @@ Public Module UserCode
         s1.Caption = "{0}日 小计"
 
 
-        With OO_00oOO.Tables("日结账_Table1")
+        With Tables("日结账_Table1")
             .SubtotalGroups.Clear()
             .SubtotalGroups.Add(s1)
             .Subtotal()

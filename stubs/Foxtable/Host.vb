@@ -5,7 +5,7 @@ Imports System.IO
 Imports System.Reflection
 
 ' The host's project-wide objects; in the global namespace so that the parts reach them by their bare names.
-Public Module OO_00oOO
+Public Module ProjectObjects
     Friend ReadOnly TableSet As New Dictionary(Of String, Foxtable.Table)(StringComparer.OrdinalIgnoreCase)
     Friend ReadOnly DataTableSet As New Dictionary(Of String, Foxtable.DataTable)(StringComparer.OrdinalIgnoreCase)
     Friend ReadOnly FormSet As New Dictionary(Of String, Foxtable.Form)

@@ -39,13 +39,10 @@ Public Module UserCode
             Exit Sub
         End If
 
-        Dim r, r1 As Row
-        Dim dr As Foxtable.DataRow
+        Dim r As Row
         Dim drowpo As Integer
         For Each r In Tables("付款未收回_Table1").GetCheckedRows()
-            r1 = r
-            dr = r1.DataRow
-            drowpo = Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(r.DataRow)
             If drowpo >= 0 Then
                 Tables("hydj").Position = drowpo
             End If
@@ -94,13 +91,10 @@ Public Module UserCode
             Exit Sub
         End If
 
-        Dim r, r1 As Row
-        Dim dr As Foxtable.DataRow
+        Dim r As Row
         Dim drowpo As Integer
         For Each r In Tables("欠款未收回_Table1").GetCheckedRows()
-            r1 = r
-            dr = r1.DataRow
-            drowpo = Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(r.DataRow)
             If drowpo >= 0 Then
                 Tables("hydj").Position = drowpo
             End If
@@ -339,13 +333,10 @@ Public Module UserCode
             Exit Sub
         End If
 
-        Dim r, r1 As Row
-        Dim dr As Foxtable.DataRow
+        Dim r As Row
         Dim drowpo As Integer
         For Each r In Tables("欠款结算_Table1").GetCheckedRows()
-            r1 = r
-            dr = r1.DataRow
-            drowpo = Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(r.DataRow)
             If drowpo >= 0 Then
                 Tables("hydj").Position = drowpo
             End If
@@ -406,13 +397,10 @@ Public Module UserCode
             Exit Sub
         End If
 
-        Dim r, r1 As Row
-        Dim dr As Foxtable.DataRow
+        Dim r As Row
         Dim drowpo As Integer
         For Each r In Tables("欠款已结_Table1").GetCheckedRows()
-            r1 = r
-            dr = r1.DataRow
-            drowpo = Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(r.DataRow)
             If drowpo >= 0 Then
                 Tables("hydj").Position = drowpo
             End If
@@ -1023,13 +1011,10 @@ Public Module UserCode
             Exit Sub
         End If
 
-        Dim r, r1 As Row
-        Dim dr As Foxtable.DataRow
+        Dim r As Row
         Dim drowpo As Integer
         For Each r In Tables("欠款结算_Table1").GetCheckedRows()
-            r1 = r
-            dr = r1.DataRow
-            drowpo = Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(r.DataRow)
             If drowpo >= 0 Then
                 Tables("hydj").Position = drowpo
             End If
@@ -1057,13 +1042,10 @@ Public Module UserCode
             Exit Sub
         End If
 
-        Dim r, r1 As Row
-        Dim dr As Foxtable.DataRow
+        Dim r As Row
         Dim drowpo As Integer
         For Each r In Tables("欠款结算_Table1").GetCheckedRows()
-            r1 = r
-            dr = r1.DataRow
-            drowpo = Tables("hydj").FindRow(dr)
+            drowpo = Tables("hydj").FindRow(r.DataRow)
             If drowpo >= 0 Then
                 Tables("hydj").Position = drowpo
             End If

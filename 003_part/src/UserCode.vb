@@ -200,21 +200,21 @@ Public Module UserCode
         Dim grp As String = e.Form.Controls("UserGroup").Value
         Dim pwd As String = e.Form.Controls("PassWord").Value
 
-        Dim endO As New Foxtable.SQLCommand
+        Dim sqlCmd As New Foxtable.SQLCommand
         Dim formn, ss() As String
         Dim nn As String
         formn = e.Form.Text
         ss = formn.Split("-")
         nn = ss(ss.Length - 1)
-        endO.ConnectionName = "sqldb"
+        sqlCmd.ConnectionName = "sqldb"
         If name = "" OrElse grp = "" Then
             MessageBox.Show("请输入用户名和用户分组!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
 
-        endO.CommandText = "Update {Users} Set [Name] = '" & Replace(name, "'", "''") & "',[Group] = '" & Replace(grp, "'", "''")
-        endO.CommandText &= "', [Password] = '" & HashPassword(pwd) & "' Where [Name]= '" & Replace(nn, "'", "''") & "'"
-        If endO.ExecuteNonQuery = 1 Then
+        sqlCmd.CommandText = "Update {Users} Set [Name] = '" & Replace(name, "'", "''") & "',[Group] = '" & Replace(grp, "'", "''")
+        sqlCmd.CommandText &= "', [Password] = '" & HashPassword(pwd) & "' Where [Name]= '" & Replace(nn, "'", "''") & "'"
+        If sqlCmd.ExecuteNonQuery = 1 Then
             If Forms("用户管理").Opened Then
                 With Forms("用户管理").Controls("ListBox1")
                     .Items(.SelectedIndex) = name
@@ -418,10 +418,10 @@ Public Module UserCode
         If selName = "admin" Then
             MessageBox.Show("管理员不能删除!")
         Else
-            Dim endO As New Foxtable.SQLCommand
-            endO.ConnectionName = "sqldb"
-            endO.CommandText = "Delete From {Users} Where [Name] = '" & Replace(selName, "'", "''") & "'"
-            endO.ExecuteNonQuery()
+            Dim sqlCmd As New Foxtable.SQLCommand
+            sqlCmd.ConnectionName = "sqldb"
+            sqlCmd.CommandText = "Delete From {Users} Where [Name] = '" & Replace(selName, "'", "''") & "'"
+            sqlCmd.ExecuteNonQuery()
             lst.Items.RemoveAt(lst.SelectedIndex)
             lst.Select()
         End If
@@ -437,12 +437,12 @@ Public Module UserCode
     End Sub
 
     Sub ASFRL05I1J5dKaoNy(ByVal e As Foxtable.ControlEventArgs)
-        Dim i As String = e.Form.Controls("ComboBox2").text
+        Dim shdw As String = e.Form.Controls("ComboBox2").text
         Dim ss As String = e.Form.Controls("ComboBox1").text
         Dim filter As String
         filter += "zffs = '付款' and shbz='1'"
-        If i <> "" Then
-            filter += " and shdw = '" & Replace(i, "'", "''") & "'"
+        If shdw <> "" Then
+            filter += " and shdw = '" & Replace(shdw, "'", "''") & "'"
         End If
         If ss <> "" Then
             filter += " and jzbz = '" & Replace(ss, "'", "''") & "'"
@@ -661,21 +661,21 @@ Public Module UserCode
         Dim grp As String = e.Form.Controls("UserGroup").Value
         Dim pwd As String = e.Form.Controls("PassWord").Value
 
-        Dim endO As New Foxtable.SQLCommand
-        endO.ConnectionName = "sqldb"
+        Dim sqlCmd As New Foxtable.SQLCommand
+        sqlCmd.ConnectionName = "sqldb"
         If name = "" OrElse grp = "" Then
             MessageBox.Show("请输入用户名和用户分组!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
 
-        endO.CommandText = "Select Count(*) From {Users} Where Name = '" & Replace(name, "'", "''") & "'"
-        If endO.ExecuteScalar > 0 Then
+        sqlCmd.CommandText = "Select Count(*) From {Users} Where Name = '" & Replace(name, "'", "''") & "'"
+        If sqlCmd.ExecuteScalar > 0 Then
             MessageBox.Show("增加用户失败,已经能存在同名用户!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
 
-        endO.CommandText = "Insert Into {Users} ([Name],[Group],[Password]) Values ('" & Replace(name, "'", "''") & "','" & Replace(grp, "'", "''") & "','" & HashPassword(pwd) & "')"
-        If endO.ExecuteNonQuery = 1 Then
+        sqlCmd.CommandText = "Insert Into {Users} ([Name],[Group],[Password]) Values ('" & Replace(name, "'", "''") & "','" & Replace(grp, "'", "''") & "','" & HashPassword(pwd) & "')"
+        If sqlCmd.ExecuteNonQuery = 1 Then
             If Forms("用户管理").Opened Then
                 With Forms("用户管理").Controls("ListBox1")
                     .Items.Add(name)
@@ -863,12 +863,12 @@ Public Module UserCode
     End Sub
 
     Sub AGCvmwtkbJXiCABSp(ByVal e As Foxtable.ControlEventArgs)
-        Dim i As String = e.Form.Controls("ComboBox2").text
+        Dim shdw As String = e.Form.Controls("ComboBox2").text
         Dim ss As String = e.Form.Controls("ComboBox1").text
         Dim filter As String
         filter = "zffs = '欠款' and jzbz='欠未收' and shbz='1'"
-        If i <> "" Then
-            filter += " and shdw = '" & Replace(i, "'", "''") & "'"
+        If shdw <> "" Then
+            filter += " and shdw = '" & Replace(shdw, "'", "''") & "'"
         End If
 
 

@@ -1,4 +1,4 @@
-' The menu: each button loads what its register shows and opens its form (issue: build, start and menu).
+' The menu: each button loads what its register shows and opens its form.
 Public Class MenuTests
 
     Public Sub New()
